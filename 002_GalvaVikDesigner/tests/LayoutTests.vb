@@ -97,9 +97,15 @@ Public Class LayoutTests
             {GridType.SearchandFilter, "SearchandFilter"},
             {GridType.PageButton, "PageButtons"},
             {GridType.EmptyPanel, "EmptyPanel"}}
-        For Each type As GridType In [Enum].GetValues(GetType(GridType))
-            Assert.Equal(expected(type), Names(New GridLayout(type, Nothing).GetPrototype().Layout))
-        Next
+        Dim current As String = Directory.GetCurrentDirectory()
+        Directory.SetCurrentDirectory(Path.GetTempPath())
+        Try
+            For Each type As GridType In [Enum].GetValues(GetType(GridType))
+                Assert.Equal(expected(type), Names(New GridLayout(type, Nothing).GetPrototype().Layout))
+            Next
+        Finally
+            Directory.SetCurrentDirectory(current)
+        End Try
     End Sub
 
     <Fact>
