@@ -32,16 +32,16 @@ Public Class LayoutTests
 
     <Fact>
     Public Sub ReadsADefinitionFileAndWritesItBackAsXml()
-        Dim file As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LayoutDefinition", "Prototype", "Record Panel.xml")
-        Dim definition As LayoutDefinition = LayoutDefinition.GetFromXML(file)
+        Dim prototype As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LayoutDefinition", "Prototype", "Record Panel.xml")
+        Dim definition As LayoutDefinition = LayoutDefinition.GetFromXML(prototype)
         Assert.Equal("GEN:FieldValue", definition.Layout(0).Row(0).Cell(1).Value)
         Assert.DoesNotContain("TempString", definition.GetXMLstring())
 
         definition.TempString = "edited"
         Dim copy As String = Path.GetTempFileName()
-        System.IO.File.WriteAllText(copy, definition.GetXMLstring())
+        File.WriteAllText(copy, definition.GetXMLstring())
         Assert.Equal(definition.GetXMLstring(), LayoutDefinition.GetFromXML(copy).GetXMLstring())
-        System.IO.File.Delete(copy)
+        File.Delete(copy)
 
         Assert.Throws(Of FileNotFoundException)(Function() LayoutDefinition.GetFromXML(copy))
     End Sub
