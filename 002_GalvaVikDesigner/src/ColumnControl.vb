@@ -93,7 +93,7 @@ Partial Public Class ColumnControl
     End Function
 
     ''' <summary>
-    ''' Defaults to 1 when the attribute is missing or not a number. The name match is exact.
+    ''' Defaults to 1 when the attribute is missing or not a number.
     ''' </summary>
     Public ReadOnly Property RowSpan() As Integer
         Get

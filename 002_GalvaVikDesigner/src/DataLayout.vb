@@ -87,6 +87,7 @@ Public Class DataLayout
             Return True
         End If
         For Each rcontrol As RowControl In Me.Row
+            If rcontrol.Cell Is Nothing Then Continue For
             For Each ccontrol As ColumnControl In rcontrol.Cell
                 If Not ccontrol.Value.Trim = "" Then
                     Return False
@@ -123,6 +124,7 @@ Public Class DataLayout
         Dim sumCellArea As Integer = 0
 
         For Each rc As RowControl In Me.Row
+            If rc.Cell Is Nothing Then Continue For
             For Each cc As ColumnControl In rc.Cell
                 Dim colSpan As Integer = 1
                 Dim rowSpan As Integer = 1

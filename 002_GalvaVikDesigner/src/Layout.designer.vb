@@ -234,7 +234,7 @@ Partial Public Class AttributeType
         End If
         Dim attributeValue As Integer
         For Each attrib As AttributeType In attributes
-            If attrib.Name = name Then
+            If attrib.Name.ToLower = name.ToLower Then
                 Try
                     attributeValue = Convert.ToInt32(attrib.AttributeValue)
                 Catch ex As Exception

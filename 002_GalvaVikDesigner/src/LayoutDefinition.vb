@@ -259,7 +259,7 @@ Public Class LayoutDefinition
     ''' BelowNonRepeater, PageButtons, EmptyPanel. Any section with another name is dropped from
     ''' Layout.
     ''' </summary>
-    Public Sub UpdateLayoutDefinition(ByVal newLayouts() As DataLayout, Optional ByVal sectionName As SectionNameType = SectionNameType.SearchandFilter)
+    Public Sub UpdateLayoutDefinition(ByVal newLayouts() As DataLayout, Optional ByVal sectionName As SectionNameType? = Nothing)
         Dim rList As New ArrayList
         Dim hasSearchAndFilter As Boolean = False
         Dim hasButton As Boolean = False
@@ -456,6 +456,7 @@ Public Class LayoutDefinition
                 If c.Name = layoutName Then
                     Dim rclist() As RowControl = c.Row
                     If Not rclist Is Nothing AndAlso rclist.Length > 0 Then
+                        If rclist(0).Cell Is Nothing Then Return 0
                         For i As Integer = 0 To rclist(0).Cell.Length - 1
                             ' Passing 1 as the default makes a cell without a colspan count as one
                             ' column.
@@ -502,8 +503,12 @@ Public Class LayoutDefinition
         XMLlayoutType = GetType(LayoutDefinition)
         XMLlayoutserializer = New XmlSerializer(XMLlayoutType)
         myFileStream = New StreamReader(path)
-        Dim definition As LayoutDefinition = DirectCast(XMLlayoutserializer.Deserialize(myFileStream), LayoutDefinition)
-        myFileStream.Close()
+        Dim definition As LayoutDefinition
+        Try
+            definition = DirectCast(XMLlayoutserializer.Deserialize(myFileStream), LayoutDefinition)
+        Finally
+            myFileStream.Close()
+        End Try
 
         Return definition
     End Function

@@ -109,7 +109,7 @@ Public Class LayoutTests
     End Sub
 
     <Fact>
-    Public Sub SavesTheEditsOfTheNamedSectionOnly()
+    Public Sub SavesTheEditsOfTheNamedSectionOrOfAllSections()
         Dim definition As LayoutDefinition = DefinitionOf(Section("Repeater", Cell("old")), Section("Button", Cell("Save")), Section("SearchandFilter", Cell("Find")))
         Dim edited As DataLayout() = {Section("Repeater", Cell("new")), Section("Button", Cell("Changed"))}
 
@@ -125,6 +125,10 @@ Public Class LayoutTests
         Assert.True(DataLayout.IsEquals(definition.Layout, {Section("SearchandFilter", Cell("Find")), Section("Button", Cell("Save"))}))
         Assert.False(DataLayout.IsEquals(definition.Layout, {Section("Button", Cell("Save")), Section("SearchandFilter", Cell("Find"))}))
         Assert.False(DataLayout.IsEquals(definition.Layout, Nothing))
+
+        definition.UpdateLayoutDefinition({Section("Button", Cell("Changed")), Section("SearchandFilter", Cell(" "))})
+        Assert.Equal("Button", Names(definition.Layout))
+        Assert.Equal("Changed", definition.Layout(0).Row(0).Cell(0).Value)
     End Sub
 
     <Fact>
@@ -145,7 +149,7 @@ Public Class LayoutTests
         AttributeType.RemoveAttribute(attributes, "RowSpan")
         Assert.Equal("COLSPAN,COLSPAN,class", String.Join(",", Array.ConvertAll(attributes, Function(a) a.Name)))
         Assert.Equal("2", AttributeType.GetAttributeValue(attributes, "colspan"))
-        Assert.Equal(7, AttributeType.GetAttributeIntValue(attributes, "colspan", 7))
+        Assert.Equal(2, AttributeType.GetAttributeIntValue(attributes, "colspan", 7))
         Assert.True(AttributeType.HasAttribute(attributes, "Class"))
         Assert.Equal(3, c.CellSpan)
 
@@ -162,7 +166,7 @@ Public Class LayoutTests
         Dim layout As DataLayout = Section("Repeater", tall, Cell(""))
         Dim second As New RowControl
         second.Cell = {Cell("b")}
-        layout.Row = {layout.Row(0), second}
+        layout.Row = {layout.Row(0), second, New RowControl}
         Assert.Equal(2, layout.GetNumOfBlockInRow())
         Assert.True(layout.HasRowAndCell())
         Assert.False(layout.HasNoEmptyCell())
@@ -173,6 +177,12 @@ Public Class LayoutTests
         Dim definition As LayoutDefinition = DefinitionOf(layout, New DataLayout(), Section("Button", Cell("c")))
         Assert.Equal(4, definition.GetAllCell().Count)
         Assert.Equal(3, definition.GetColumnSpanCount("Repeater"))
+
+        Dim cellless As New DataLayout
+        cellless.Name = "Repeater"
+        cellless.Row = {New RowControl}
+        Assert.True(cellless.HasNoEmptyCell())
+        Assert.Equal(4, DefinitionOf(cellless).GetDataViewAreaForTableControl(True).LayoutSections(0).Layout.Row(0).Cell.Length)
     End Sub
 
 End Class

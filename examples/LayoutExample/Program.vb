@@ -46,9 +46,7 @@ Module Program
         End If
 
         Dim changed As New LayoutChangedArgs(grid.GetDataLayouts())
-        For Each section As LayoutSection In grid.LayoutSections
-            definition.UpdateLayoutDefinition(changed.Layouts, section.SectionName)
-        Next
+        definition.UpdateLayoutDefinition(changed.Layouts)
         Console.WriteLine(definition.GetXMLstring())
     End Sub
 

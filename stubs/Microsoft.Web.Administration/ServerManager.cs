@@ -8,7 +8,7 @@ using System.Xml.Linq;
 
 namespace Microsoft.Web.Administration
 {
-    public class ServerManager
+    public class ServerManager : IDisposable
     {
         private readonly string path = Environment.GetEnvironmentVariable("IIS_APPHOST_CONFIG");
         private readonly XDocument config;
@@ -26,6 +26,11 @@ namespace Microsoft.Web.Administration
         public void CommitChanges()
         {
             config.Save(path);
+        }
+
+        // The file is read whole when the manager is made, so no handle is left to release.
+        public void Dispose()
+        {
         }
     }
 
