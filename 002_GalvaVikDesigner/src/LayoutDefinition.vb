@@ -1,5 +1,4 @@
 Imports System.IO
-Imports GalvaVik.Designer.XmlSerialization
 Imports System.Xml.Serialization
 
 '''<HistoryWizardFlag>
