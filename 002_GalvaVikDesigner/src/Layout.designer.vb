@@ -168,7 +168,7 @@ Partial Public Class AttributeType
 
         If HasAttribute(attributes, name) Then
             For Each attr As AttributeType In attributes
-                If attr.Name.ToLower.ToLower = name.ToLower Then
+                If attr.Name.ToLower = name.ToLower Then
                     attr.Name = name
                     attr.AttributeValue = value
                 End If
