@@ -45,13 +45,11 @@ Partial Public Class ColumnControl
     ''' XmlSerializer writes survive the copy.
     ''' </summary>
     Public Function Clone() As ColumnControl
-        Dim s As String = GetXMLstring()
-        Return GetFromString(s)
+        Return GetFromString(GetXMLstring())
     End Function
 
     Public Shared Function GetFromString(ByVal str As String) As ColumnControl
-        Dim stringType As Type = GetType(ColumnControl)
-        Dim xms As XmlSerializer = New XmlSerializer(stringType)
+        Dim xms As XmlSerializer = New XmlSerializer(GetType(ColumnControl))
         Dim reader As New StringReader(str)
         Dim rt As ColumnControl = CType(xms.Deserialize(reader), ColumnControl)
         reader.Close()
@@ -60,8 +58,7 @@ Partial Public Class ColumnControl
 
 
     Public Function GetXMLstring() As String
-        Dim stringType As Type = GetType(ColumnControl)
-        Dim xms As XmlSerializer = New XmlSerializer(stringType)
+        Dim xms As XmlSerializer = New XmlSerializer(GetType(ColumnControl))
         Dim str As New StringWriter
 
         xms.Serialize(str, Me)

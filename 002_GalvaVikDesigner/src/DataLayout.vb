@@ -62,12 +62,10 @@ Public Class DataLayout
     Public Function GetXMLString()
 
         Dim XMLLayoutSerializer As XmlSerializer
-        Dim XMLLayoutType As Type
         Dim XMLLayoutSW As StringWriter
         Dim XMLstring As String
 
-        XMLLayoutType = GetType(DataLayout)
-        XMLLayoutSerializer = New XmlSerializer(XMLLayoutType)
+        XMLLayoutSerializer = New XmlSerializer(GetType(DataLayout))
         XMLLayoutSW = New StringWriter()
         XMLLayoutSerializer.Serialize(XMLLayoutSW, Me)
         XMLstring = XMLLayoutSW.ToString

@@ -45,13 +45,11 @@ Partial Public Class RowControl
     End Property
 
     Public Function Clone() As RowControl
-        Dim s As String = GetXMLstring()
-        Return GetFromString(s)
+        Return GetFromString(GetXMLstring())
     End Function
 
     Public Shared Function GetFromString(ByVal str As String) As RowControl
-        Dim stringType As Type = GetType(RowControl)
-        Dim xms As XmlSerializer = New XmlSerializer(stringType)
+        Dim xms As XmlSerializer = New XmlSerializer(GetType(RowControl))
         Dim reader As New StringReader(str)
         Dim rt As RowControl = CType(xms.Deserialize(reader), RowControl)
         reader.Close()
@@ -60,8 +58,7 @@ Partial Public Class RowControl
 
 
     Public Function GetXMLstring() As String
-        Dim stringType As Type = GetType(RowControl)
-        Dim xms As XmlSerializer = New XmlSerializer(stringType)
+        Dim xms As XmlSerializer = New XmlSerializer(GetType(RowControl))
         Dim str As New StringWriter
 
         xms.Serialize(str, Me)
@@ -142,8 +139,7 @@ Partial Public Class AttributeType
     End Function
 
     Public Shared Function GetFromString(ByVal str As String) As AttributeType
-        Dim stringType As Type = GetType(AttributeType)
-        Dim xms As XmlSerializer = New XmlSerializer(stringType)
+        Dim xms As XmlSerializer = New XmlSerializer(GetType(AttributeType))
         Dim reader As New StringReader(str)
         Dim rt As AttributeType = CType(xms.Deserialize(reader), AttributeType)
         reader.Close()
@@ -152,8 +148,7 @@ Partial Public Class AttributeType
 
 
     Public Function GetXMLstring() As String
-        Dim stringType As Type = GetType(AttributeType)
-        Dim xms As XmlSerializer = New XmlSerializer(stringType)
+        Dim xms As XmlSerializer = New XmlSerializer(GetType(AttributeType))
         Dim str As New StringWriter
 
         xms.Serialize(str, Me)

@@ -45,12 +45,10 @@ Public Class LayoutDefinition
     ''' </summary>
     Public Function GetXMLstring() As String
         Dim XMLLayoutSerializer As XmlSerializer
-        Dim XMLLayoutType As Type
         Dim XMLLayoutSW As StringWriter
         Dim XMLstring As String
 
-        XMLLayoutType = GetType(LayoutDefinition)
-        XMLLayoutSerializer = New XmlSerializer(XMLLayoutType)
+        XMLLayoutSerializer = New XmlSerializer(GetType(LayoutDefinition))
         XMLLayoutSW = New StringWriter()
         XMLLayoutSerializer.Serialize(XMLLayoutSW, Me)
         XMLstring = XMLLayoutSW.ToString
@@ -497,10 +495,8 @@ Public Class LayoutDefinition
     Public Shared Function GetFromXML(ByVal path As String) As LayoutDefinition
         Dim myFileStream As StreamReader
         Dim XMLlayoutserializer As XmlSerializer
-        Dim XMLlayoutType As Type
         'XMLlayout serialization
-        XMLlayoutType = GetType(LayoutDefinition)
-        XMLlayoutserializer = New XmlSerializer(XMLlayoutType)
+        XMLlayoutserializer = New XmlSerializer(GetType(LayoutDefinition))
         myFileStream = New StreamReader(path)
         Dim definition As LayoutDefinition
         Try
