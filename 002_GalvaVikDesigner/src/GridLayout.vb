@@ -37,7 +37,7 @@ Public Structure GridLayout
         Dim defaultCellIndex As Integer = 999999
 
         If layoutSections IsNot Nothing Then
-            For Each layoutSection As LayoutSection In _layoutSections
+            For Each layoutSection As LayoutSection In layoutSections
                 If layoutSection.Layout IsNot Nothing AndAlso layoutSection.Layout.Row IsNot Nothing Then
                     Dim hasValueRow As Boolean = False
                     For Each row As RowControl In layoutSection.Layout.Row
